@@ -44,7 +44,7 @@ Public Class cls_IO
                     ' A [Tile] block holds the tile file name, then its X and Y tile coordinates.
                     Dim mytile As String = myreader.ReadLine()
                     Dim mytilepos As New Point(myreader.ReadLine(), myreader.ReadLine())
-                    Dim loadedtile As cls_tile = LoadTile(inpath & "\tiles\" & mytile, mytilepos, curlayer, inpath)
+                    Dim loadedtile As cls_tile = LoadTile(inpath & "/tiles/" & mytile, mytilepos, curlayer, inpath)
                     returntiles.Add(loadedtile)
                 Case "[Layer]"
                     line = ""
@@ -67,7 +67,7 @@ Public Class cls_IO
         Loop
         Select Case line
             Case "[Background_Tile]"
-                returntile = Me.LoadTile(inpath & "\tiles\" & myreader.ReadLine(), New Point(0, 0), 0, inpath)
+                returntile = Me.LoadTile(inpath & "/tiles/" & myreader.ReadLine(), New Point(0, 0), 0, inpath)
                 myreader.Close()
             Case "[End]"
                 myreader.Close()
@@ -115,7 +115,7 @@ Public Class cls_IO
                 Case "[End]"
                     ' The tile is built only at [End], after every section has been read; the
                     ' tileset path is relative to the img folder.
-                    returntile = New cls_tile(New Bitmap(inpath & "\img\" & mytilesetpath), mytransparancy, mytilesetrectangle, inpos, inlayer, mycollision)
+                    returntile = New cls_tile(New Bitmap(inpath & "/img/" & mytilesetpath), mytransparancy, mytilesetrectangle, inpos, inlayer, mycollision)
                     myreader.Close()
             End Select
         Loop Until line = "[End]"
@@ -131,7 +131,7 @@ Public Class cls_IO
         Dim infodesc As String = ""
         Dim line As String = ""
         Dim infostartlevel As String = ""
-        Dim myreader As New StreamReader(inpath & "\info.cfg")
+        Dim myreader As New StreamReader(inpath & "/info.cfg")
         Do
             Do Until line = "[Name]" Or line = "[Description]" Or line = "[Image]" Or line = "[Start]" Or line = "[End]"
                 line = myreader.ReadLine()
@@ -152,10 +152,10 @@ Public Class cls_IO
                 Case "[Image]"
                     line = ""
                     ' The image and start map paths are relative to the map folder.
-                    infoimg = inpath & "\" & myreader.ReadLine()
+                    infoimg = inpath & "/" & myreader.ReadLine()
                 Case "[Start]"
                     line = ""
-                    infostartlevel = inpath & "\" & myreader.ReadLine()
+                    infostartlevel = inpath & "/" & myreader.ReadLine()
                 Case "[End]"
                     myreader.Close()
             End Select

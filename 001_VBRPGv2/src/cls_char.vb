@@ -38,7 +38,8 @@ Public Class cls_char
     End Property
 
     Public Sub New(ByVal intexture As Bitmap, ByVal inpos As Point)
-        texture = intexture
+        ' A 32-bit copy: libgdiplus turns the key colour of a bitmap loaded from a file white.
+        texture = New Bitmap(intexture)
         ' The colour of the top-left pixel becomes the transparent colour for the whole sheet.
         texture.MakeTransparent(texture.GetPixel(0, 0))
         ' Worked example: a 64-pixel-wide sheet gives 4 frames, 16/4 = 4 pixels per step, 3
@@ -57,6 +58,23 @@ Public Class cls_char
     End Sub
     Public Sub ChangeDirection(ByVal indir As Integer)
         dir = indir
+    End Sub
+    ''' <summary>
+    ''' While moving, takes one step of movementperframe pixels every animdelay ms, cycling the
+    ''' walking columns 1 to frames; a whole tile ends the move on the next tile, idle again.
+    ''' </summary>
+    Public Sub Animation(ByVal intime As Date)
+        If moving And intime >= nexttime Then
+            offset = NewOffset(dir)
+            animindex = animindex Mod frames + 1
+            nexttime = intime.AddMilliseconds(animdelay)
+            If Math.Abs(offset.X + offset.Y) >= 16 Then
+                pos = NewPos(dir)
+                offset = New Point(0, 0)
+                animindex = 0
+                moving = False
+            End If
+        End If
     End Sub
     Public Function Collision(ByVal inmap As cls_map, ByVal indir As Integer)
         Dim nextpos As Point = NewPos(indir)

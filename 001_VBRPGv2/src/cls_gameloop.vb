@@ -18,8 +18,8 @@ Public Class cls_gameloop
     Public Sub New(ByVal sender As Form)
         mainform = sender
         ' A 336 by 240 render area holds 21 by 15 tiles of 16 pixels.
-        rendering = New cls_rendering(336, 240, 60, mainform)
-        player = New cls_char(New Bitmap(Application.StartupPath & "\chars\w_flamme_01.bmp"), New Point(0, 0)) 'hardcoded just for testing
+        rendering = New cls_rendering(mainform, New Point(336, 240), 60)
+        player = New cls_char(New Bitmap(Application.StartupPath & "/chars/w_flamme_01.bmp"), New Point(0, 0)) 'hardcoded just for testing
     End Sub
 
     Public Sub StartLoop()
@@ -29,6 +29,8 @@ Public Class cls_gameloop
 
     Public Sub StopLoop()
         isrunning = False
+        ' Waits for the loop's last frame, so that none is handed to a closed form.
+        thr_loop.Join()
     End Sub
 
     Public Sub Input(ByVal inkey As System.Windows.Forms.KeyEventArgs, ByVal down As Boolean)

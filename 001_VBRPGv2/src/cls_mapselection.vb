@@ -16,7 +16,7 @@ Public Class cls_mapselection
     Public Sub New()
 
         Dim paths() As String
-        paths = System.IO.Directory.GetDirectories(Application.StartupPath & "\maps\")
+        paths = System.IO.Directory.GetDirectories(Application.StartupPath & "/maps/")
 
         Dim mapinfotoadd As cls_mapinfo
 
@@ -32,7 +32,7 @@ Public Class cls_mapselection
         Dim TempMap As New Bitmap(336, 240)
         Dim g As Graphics = Graphics.FromImage(TempMap)
         g.Clear(Color.Black)
-        g.DrawImageUnscaled(New Bitmap(Application.StartupPath & "\img\BG_Charselection.bmp"), New Point(0, 0))
+        g.DrawImageUnscaled(New Bitmap(Application.StartupPath & "/img/BG_Charselection.bmp"), New Point(0, 0))
 
         g.DrawString(Headline, uifont, uibrush, HeadlinePos)
         g.DrawImageUnscaled(PreviewImage(), PreviewImagePos())

@@ -113,7 +113,7 @@ Public Class cls_rendering
 
         Dim targetbitmap As Bitmap = renderresult
 
-        targetbitmap.Save(Application.StartupPath & "\" & Now.Year & "_" & Now.Month & "_" & Now.Day & "_" & Now.Hour & "_" & Now.Minute & "_" & Now.Second & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        targetbitmap.Save(Application.StartupPath & "/" & Now.Year & "_" & Now.Month & "_" & Now.Day & "_" & Now.Hour & "_" & Now.Minute & "_" & Now.Second & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
     End Sub
     ''' <summary>
     ''' Counts calls within one clock second and returns the previous second's count.

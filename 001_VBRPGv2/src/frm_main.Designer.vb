@@ -31,15 +31,15 @@ Partial Class frm_main
         '
         Me.pic_output.Location = New System.Drawing.Point(0, 0)
         Me.pic_output.Name = "pic_output"
-        Me.pic_output.Size = New System.Drawing.Size(99, 46)
+        Me.pic_output.Size = New System.Drawing.Size(336, 240)
         Me.pic_output.TabIndex = 0
         Me.pic_output.TabStop = False
         '
         'frm_main
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(377, 310)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
+        Me.ClientSize = New System.Drawing.Size(336, 240)
         Me.Controls.Add(Me.pic_output)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)

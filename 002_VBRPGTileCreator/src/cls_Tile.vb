@@ -15,7 +15,8 @@ Public Class cls_tile
         Dim target As New Bitmap(80, 80)
         Dim targetgraphics As Graphics = Graphics.FromImage(target)
 
-        Dim tilesetbitmap As Bitmap = New Bitmap(tileset)
+        ' A 32-bit copy: libgdiplus turns the key colour of a bitmap loaded from a file white.
+        Dim tilesetbitmap As Bitmap = New Bitmap(New Bitmap(tileset))
         ' This runs before drawing, so pixels of this colour leave the target background showing.
         tilesetbitmap.MakeTransparent(transparency)
 
@@ -24,7 +25,8 @@ Public Class cls_tile
     End Function
 
     Public Function RenderTileSet() As Bitmap
-        Dim targetbitmap As Bitmap = New Bitmap(tileset)
+        ' A 32-bit copy of the file, as libgdiplus paints no 24-bit bitmap in an AutoSize picture box.
+        Dim targetbitmap As Bitmap = New Bitmap(New Bitmap(tileset))
         Dim targetgraphics As Graphics = Graphics.FromImage(targetbitmap)
 
         ' Grid lines fall every 16 pixels. With a width of 64, they are drawn at 0, 16, 32, 48 and

@@ -105,7 +105,7 @@ Partial Class frm_main
         'frm_main
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(200, 128)
         Me.Controls.Add(Me.chk_collision)
         Me.Controls.Add(Me.cmd_save)
