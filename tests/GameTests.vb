@@ -97,7 +97,6 @@ Public Class GameJobs
             Press("Right")
             AssertColour(ColorTranslator.ToHtml(other), Frame().GetPixel(40, 120))
         Finally
-            If game IsNot Nothing AndAlso Not game.HasExited Then game.Kill() : game.WaitForExit()
             Directory.Delete(second, True)
         End Try
     End Sub
@@ -159,6 +158,7 @@ End Class
 ''' </summary>
 Public Class GameRules
     Shared ReadOnly meadow As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "maps", "meadow")
+    Shared ReadOnly sheet As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "chars", "w_flamme_01.bmp")
 
     <Fact>
     Public Sub MapFiles_SectionsInAnyOrderWithTheirDefaults()
@@ -190,7 +190,7 @@ Public Class GameRules
 
     <Fact>
     Public Sub Animation_A64PixelSheetMoves16PixelsIn4StepsOf80ms()
-        Dim player As New cls_char(New Bitmap(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "chars", "w_flamme_01.bmp")), New Point(0, 0))
+        Dim player As New cls_char(New Bitmap(sheet), New Point(0, 0))
         Dim start As Date = Now
         player.StartMovement(3)
         player.Animation(start)
@@ -209,14 +209,14 @@ Public Class GameRules
 
     <Fact>
     Public Sub Collision_TilesWithTheFlagAndTheMapsEdgesBlock()
-        Dim sheet As New Bitmap(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "chars", "w_flamme_01.bmp"))
+        Dim texture As New Bitmap(sheet)
         Dim map As New cls_map(meadow & "/start.map")
-        Dim nextToRock As New cls_char(sheet, New Point(1, 0))
+        Dim nextToRock As New cls_char(texture, New Point(1, 0))
         Assert.True(nextToRock.Collision(map, 2))
         Assert.False(nextToRock.Collision(map, 3))
         Assert.True(nextToRock.Collision(map, 0))
-        Assert.False(New cls_char(sheet, New Point(0, 1)).Collision(map, 3)) ' the roof has no collision
-        Dim corner As New cls_char(sheet, New Point(map.width, map.height))
+        Assert.False(New cls_char(texture, New Point(0, 1)).Collision(map, 3)) ' the roof has no collision
+        Dim corner As New cls_char(texture, New Point(map.width, map.height))
         Assert.True(corner.Collision(map, 2))
         Assert.True(corner.Collision(map, 3))
         Assert.False(corner.Collision(map, 1))
