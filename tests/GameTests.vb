@@ -131,6 +131,9 @@ Public Class GameJobs
         Dim frame3 As Bitmap = Frame()
         AssertColour("#6030a0", frame3.GetPixel(168, 120))
         AssertColour("#808080", frame3.GetPixel(184, 88))
+        ' Right pressed and released while Down stays held: the walk goes on down.
+        Xdotool("windowfocus " & window & " keydown Down sleep 0.05 keydown Right sleep 0.05 keyup Right sleep 0.6 keyup Down sleep 0.5")
+        AssertColour("#3050d0", Frame().GetPixel(168, 120))
     End Sub
 
     <Fact>
@@ -205,6 +208,23 @@ Public Class GameRules
         Assert.Equal(New Point(0, 16), player.position)
         Assert.False(player.IsMoving)
         Assert.Equal(Color.FromArgb(&H30, &H50, &HD0).ToArgb, player.img.GetPixel(8, 8).ToArgb) ' idle again
+    End Sub
+
+    <Fact>
+    Public Sub Frames_EachShownFrameIsDisposedWhenTheNextReplacesIt()
+        Dim poster As New Form
+        Dim handle As IntPtr = poster.Handle
+        Dim rendering As New cls_rendering(poster, New Point(336, 240), 60)
+        rendering.SetMap(New cls_map(meadow & "/start.map"))
+        Dim player As New cls_char(New Bitmap(sheet), New Point(0, 0))
+        rendering.Render(player, 0, Nothing, Now)
+        Application.DoEvents()
+        Dim first As Image = VB_RPG_v2.My.MyProject.Forms.frm_main.pic_output.Image
+        Assert.Equal(336, first.Width)
+        rendering.Render(player, 0, Nothing, Now.AddSeconds(1))
+        Application.DoEvents()
+        Assert.Throws(Of ArgumentException)(Function() first.Width)
+        poster.Dispose()
     End Sub
 
     <Fact>

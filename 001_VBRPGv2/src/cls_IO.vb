@@ -19,6 +19,7 @@ Public Class cls_IO
                 Dim mywidht As Integer = myreader.ReadLine()
                 Dim myheight As Integer = myreader.ReadLine()
                 Dim mymapsize As New Point(mywidht, myheight)
+                myreader.Close()
                 Return mymapsize
             ' Without a [Size] section the function returns the default Point (0,0).
             Case "[End]"

@@ -27,6 +27,7 @@ Public Class cls_char
             Dim sourcerec As Rectangle = New Rectangle(animindex * 16, dir * 16, 16, 16)
             Dim destrec As Rectangle = New Rectangle(0, 0, 16, 16)
             g.DrawImage(texture, destrec, sourcerec, GraphicsUnit.Pixel)
+            g.Dispose()
             Return mybitmap
         End Get
     End Property

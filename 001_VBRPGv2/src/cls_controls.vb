@@ -9,8 +9,7 @@ Public Class cls_controls
     Private enterpressed As Boolean
     Private escapepressed As Boolean
     ''' <summary>
-    ''' dir is only set on a press, never on a release, so after releasing the latest arrow while an
-    ''' earlier one is still held, Movement keeps returning the released key's direction.
+    ''' Set by the latest arrow pressed; when that one is released, an arrow still held takes over.
     ''' </summary>
     Private dir As Integer
     Private scrpending As Boolean
@@ -104,6 +103,9 @@ Public Class cls_controls
             Case Windows.Forms.Keys.Escape
                 Escape(False)
         End Select
+        ' Indexed by the direction codes: 0 up, 1 left, 2 right, 3 down.
+        Dim held() As Boolean = {uppressed, leftpressed, rightpressed, downpressed}
+        If Not held(dir) And Array.IndexOf(held, True) <> -1 Then dir = Array.IndexOf(held, True)
     End Sub
 
     Private Sub Up(ByVal down As Boolean)

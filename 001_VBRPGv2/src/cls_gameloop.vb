@@ -61,11 +61,12 @@ Public Class cls_gameloop
         Do While isrunning
             If menu = 0 Then 'game menu
                 ' Collision is only tested while the player is idle; a blocked move only turns the
-                ' player to face that way.
-                If (controls.Movement <> -1 And player.IsMoving = False And Not player.Collision(currentmap, controls.Movement)) Then
-                    player.StartMovement(controls.Movement)
-                ElseIf (controls.Movement <> -1 And player.IsMoving = False And player.Collision(currentmap, controls.Movement))
-                    player.ChangeDirection(controls.Movement) 'test if facing the right dir. when running collides, player turnes
+                ' player to face that way. The keys are read once, as the form thread may change them.
+                Dim movement As Integer = controls.Movement
+                If (movement <> -1 And player.IsMoving = False And Not player.Collision(currentmap, movement)) Then
+                    player.StartMovement(movement)
+                ElseIf (movement <> -1 And player.IsMoving = False And player.Collision(currentmap, movement))
+                    player.ChangeDirection(movement) 'test if facing the right dir. when running collides, player turnes
                 End If
             End If
 

@@ -32,11 +32,14 @@ Public Class cls_mapselection
         Dim TempMap As New Bitmap(336, 240)
         Dim g As Graphics = Graphics.FromImage(TempMap)
         g.Clear(Color.Black)
-        g.DrawImageUnscaled(New Bitmap(Application.StartupPath & "/img/BG_Charselection.bmp"), New Point(0, 0))
+        Using background As New Bitmap(Application.StartupPath & "/img/BG_Charselection.bmp")
+            g.DrawImageUnscaled(background, New Point(0, 0))
+        End Using
 
         g.DrawString(Headline, uifont, uibrush, HeadlinePos)
         g.DrawImageUnscaled(PreviewImage(), PreviewImagePos())
         g.DrawString(Description(), uifont, uibrush, DescriptionPos())
+        g.Dispose()
 
 
         Return TempMap
@@ -84,7 +87,9 @@ Public Class cls_mapselection
         Dim TempMap As New Bitmap(336, 240)
         Dim g As Graphics = Graphics.FromImage(TempMap)
 
-        Dim stringx As Integer = g.MeasureString("<  " & list_mapinfos(selected).Name & "  >", uifont).Width
+        Dim stringx As Integer = g.MeasureString("< " & list_mapinfos(selected).Name & " >", uifont).Width
+        g.Dispose()
+        TempMap.Dispose()
 
         ' Centres the headline on the 336 pixel wide canvas: text 200 wide gives x 68.
         Return New Point((336 - stringx) / 2, 4)
@@ -108,6 +113,8 @@ Public Class cls_mapselection
 
         Dim stringx As Integer = g.MeasureString(Description, uifont).Width
         Dim stringy As Integer = g.MeasureString(Description, uifont).Height
+        g.Dispose()
+        TempMap.Dispose()
 
         ' Centres the text in the area right of the preview: preview 128 and text 100 wide give x
         ' 144 + (192 - 100) / 2 = 190.

@@ -1,7 +1,7 @@
 Imports System.Drawing
 
 Public Class cls_rendering
-    Private Delegate Sub ApplyDelegate()
+    Private Delegate Sub ApplyDelegate(ByVal inframe As Bitmap)
 
     Dim resolution As Point
     Dim frequency As Integer ' Max. FPS
@@ -69,7 +69,9 @@ Public Class cls_rendering
                     Next i
                     ' Layer 0 is drawn before the player and layer 1 after it, so layer 1 covers
                     ' the player; other layers are never drawn.
-                    g.DrawImageUnscaled(inplayer.img, New Point(10 * 16, 7 * 16))
+                    Using playerimg As Bitmap = inplayer.img
+                        g.DrawImageUnscaled(playerimg, New Point(10 * 16, 7 * 16))
+                    End Using
 
                     For i = 0 To currentmap.list_tiles.Count - 1
                         mapTile = currentmap.list_tiles(i)
@@ -82,16 +84,19 @@ Public Class cls_rendering
                     Next i
 
                 Case 1 ' Menü
-                    g.DrawImageUnscaled(inmapselection.Render, New Point(0, 0))
+                    Using menuimg As Bitmap = inmapselection.Render
+                        g.DrawImageUnscaled(menuimg, New Point(0, 0))
+                    End Using
 
             End Select
 
             ' The frame count only advances here, so it stops while showticks is False; this call
             ' also adds one tick per frame.
             If showticks = True Then g.DrawString(FPS_Counter.ToString & " FPS, " & Tick_Counter.ToString & " Ticks", uifont, uibrush, New Point(0, 0))
+            g.Dispose()
 
             renderresult = FrameResult
-            outform.BeginInvoke(New ApplyDelegate(AddressOf ApplyBitmap))
+            outform.BeginInvoke(New ApplyDelegate(AddressOf ApplyBitmap), FrameResult)
             ' Frequency 60 gives CInt(16.67) = 17 ms between frames; frequency 0 makes CInt throw.
             nexttime = intime.AddMilliseconds(CInt(1000 / frequency))
         Else
@@ -124,7 +129,7 @@ Public Class cls_rendering
         Else
             maxfps = currentfps
             currentfpssec = Now.Second
-            currentfps = 0
+            currentfps = 1
         End If
 
         Return maxfps
@@ -136,7 +141,7 @@ Public Class cls_rendering
         Else
             maxticks = currentticks
             currentticksec = Now.Second
-            currentticks = 0
+            currentticks = 1
 
         End If
 
@@ -145,8 +150,13 @@ Public Class cls_rendering
     End Function
 
 
-    Private Sub ApplyBitmap()
-        frm_main.pic_output.Image = renderresult
+    ''' <summary>
+    ''' Shows each frame in turn and disposes the one that it replaces.
+    ''' </summary>
+    Private Sub ApplyBitmap(ByVal inframe As Bitmap)
+        Dim previousframe As Image = frm_main.pic_output.Image
+        frm_main.pic_output.Image = inframe
+        If previousframe IsNot Nothing Then previousframe.Dispose()
     End Sub
     Public Sub New(ByVal inoutform As Form, ByVal inresolution As Point, ByVal infrequency As Integer)
         outform = inoutform

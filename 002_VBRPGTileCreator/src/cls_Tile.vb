@@ -15,18 +15,25 @@ Public Class cls_tile
         Dim target As New Bitmap(80, 80)
         Dim targetgraphics As Graphics = Graphics.FromImage(target)
 
-        ' A 32-bit copy: libgdiplus turns the key colour of a bitmap loaded from a file white.
-        Dim tilesetbitmap As Bitmap = New Bitmap(New Bitmap(tileset))
+        ' A 32-bit copy: libgdiplus turns the key colour of a bitmap loaded from a file white. The
+        ' loaded one is disposed at once, so that the file is not kept locked.
+        Dim loadedbitmap As New Bitmap(tileset)
+        Dim tilesetbitmap As Bitmap = New Bitmap(loadedbitmap)
+        loadedbitmap.Dispose()
         ' This runs before drawing, so pixels of this colour leave the target background showing.
         tilesetbitmap.MakeTransparent(transparency)
 
         targetgraphics.DrawImage(tilesetbitmap, New Rectangle(0, 0, 80, 80), srcrect, GraphicsUnit.Pixel)
+        targetgraphics.Dispose()
+        tilesetbitmap.Dispose()
         RenderTile = target
     End Function
 
     Public Function RenderTileSet() As Bitmap
         ' A 32-bit copy of the file, as libgdiplus paints no 24-bit bitmap in an AutoSize picture box.
-        Dim targetbitmap As Bitmap = New Bitmap(New Bitmap(tileset))
+        Dim loadedbitmap As New Bitmap(tileset)
+        Dim targetbitmap As Bitmap = New Bitmap(loadedbitmap)
+        loadedbitmap.Dispose()
         Dim targetgraphics As Graphics = Graphics.FromImage(targetbitmap)
 
         ' Grid lines fall every 16 pixels. With a width of 64, they are drawn at 0, 16, 32, 48 and
@@ -41,6 +48,7 @@ Public Class cls_tile
 
         ' The red frame is drawn after the grid, so grid lines never cover it.
         targetgraphics.DrawRectangle(Pens.Red, srcrect)
+        targetgraphics.Dispose()
 
         RenderTileSet = targetbitmap
     End Function
