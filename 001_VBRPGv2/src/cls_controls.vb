@@ -105,7 +105,8 @@ Public Class cls_controls
         End Select
         ' Indexed by the direction codes: 0 up, 1 left, 2 right, 3 down.
         Dim held() As Boolean = {uppressed, leftpressed, rightpressed, downpressed}
-        If Not held(dir) And Array.IndexOf(held, True) <> -1 Then dir = Array.IndexOf(held, True)
+        Dim stillheld As Integer = Array.IndexOf(held, True)
+        If Not held(dir) And stillheld <> -1 Then dir = stillheld
     End Sub
 
     Private Sub Up(ByVal down As Boolean)
