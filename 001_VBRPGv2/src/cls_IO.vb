@@ -16,9 +16,9 @@ Public Class cls_IO
         Select Case line
             Case "[Size]"
                 ' Width comes first, then height, one number per line.
-                Dim mywidht As Integer = myreader.ReadLine()
+                Dim mywidth As Integer = myreader.ReadLine()
                 Dim myheight As Integer = myreader.ReadLine()
-                Dim mymapsize As New Point(mywidht, myheight)
+                Dim mymapsize As New Point(mywidth, myheight)
                 myreader.Close()
                 Return mymapsize
             ' Without a [Size] section the function returns the default Point (0,0).
@@ -82,7 +82,7 @@ Public Class cls_IO
         Dim line As String = ""
         Dim mytilesetpath As String = ""
         Dim mytilesetrectangle As Rectangle
-        Dim mytransparancy As Color
+        Dim mytransparency As Color
         Dim myr, myg, myb, myx, myy, myx2, myy2 As Integer
         Dim mycollision As Boolean = False
         Do
@@ -97,7 +97,7 @@ Public Class cls_IO
                     myr = CInt(myreader.ReadLine())
                     myg = CInt(myreader.ReadLine())
                     myb = CInt(myreader.ReadLine())
-                    mytransparancy = Color.FromArgb(myr, myg, myb)
+                    mytransparency = Color.FromArgb(myr, myg, myb)
                 Case "[Tileset]"
                     line = ""
                     mytilesetpath = myreader.ReadLine()
@@ -116,7 +116,7 @@ Public Class cls_IO
                 Case "[End]"
                     ' The tile is built only at [End], after every section has been read; the
                     ' tileset path is relative to the img folder.
-                    returntile = New cls_tile(New Bitmap(inpath & "/img/" & mytilesetpath), mytransparancy, mytilesetrectangle, inpos, inlayer, mycollision)
+                    returntile = New cls_tile(New Bitmap(inpath & "/img/" & mytilesetpath), mytransparency, mytilesetrectangle, inpos, inlayer, mycollision)
                     myreader.Close()
             End Select
         Loop Until line = "[End]"
