@@ -94,9 +94,9 @@ Public Class cls_IO
             Select Case line
                 Case "[Transparency]"
                     line = ""
-                    myr = CInt(myreader.ReadLine())
-                    myg = CInt(myreader.ReadLine())
-                    myb = CInt(myreader.ReadLine())
+                    myr = myreader.ReadLine()
+                    myg = myreader.ReadLine()
+                    myb = myreader.ReadLine()
                     mytransparency = Color.FromArgb(myr, myg, myb)
                 Case "[Tileset]"
                     line = ""
