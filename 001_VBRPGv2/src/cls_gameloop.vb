@@ -13,7 +13,7 @@ Public Class cls_gameloop
     'threading
     Private thr_loop As New Threading.Thread(AddressOf LoopEvents)
     'controls
-    Private mainform As New Form
+    Private mainform As Form
 
     Public Sub New(ByVal sender As Form)
         mainform = sender
