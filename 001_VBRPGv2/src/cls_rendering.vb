@@ -47,11 +47,9 @@ Public Class cls_rendering
                     ' background tile.
                     For x = 0 To currentmap.width
                         For y = 0 To currentmap.height
-                            Dim tempTile As cls_tile
-                            tempTile = currentmap.backgroundtile
                             ' Offset 160,112 is where the player image is drawn, so the map
                             ' scrolls around the player.
-                            g.DrawImageUnscaled(tempTile.img, (x * 16) - inplayer.position.X + 160, (y * 16) - inplayer.position.Y + 112)
+                            g.DrawImageUnscaled(currentmap.backgroundtile.img, (x * 16) - inplayer.position.X + 160, (y * 16) - inplayer.position.Y + 112)
 
 
                         Next y
@@ -116,9 +114,7 @@ Public Class cls_rendering
     Public Sub SaveScreenshot()
 
 
-        Dim targetbitmap As Bitmap = renderresult
-
-        targetbitmap.Save(Application.StartupPath & "/" & Now.Year & "_" & Now.Month & "_" & Now.Day & "_" & Now.Hour & "_" & Now.Minute & "_" & Now.Second & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        renderresult.Save(Application.StartupPath & "/" & Now.Year & "_" & Now.Month & "_" & Now.Day & "_" & Now.Hour & "_" & Now.Minute & "_" & Now.Second & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
     End Sub
     ''' <summary>
     ''' Counts calls within one clock second and returns the previous second's count.
