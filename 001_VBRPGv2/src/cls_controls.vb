@@ -109,8 +109,8 @@ Public Class cls_controls
         If Not held(dir) And stillheld <> -1 Then dir = stillheld
     End Sub
 
-    Private Sub Up(ByVal down As Boolean)
-        If down = True Then
+    Private Sub Up(ByVal ispressed As Boolean)
+        If ispressed = True Then
             uppressed = True
             dir = 0
         Else
@@ -127,8 +127,8 @@ Public Class cls_controls
         End If
     End Sub
 
-    Private Sub Left(ByVal down As Boolean)
-        If down = True Then
+    Private Sub Left(ByVal ispressed As Boolean)
+        If ispressed = True Then
             leftpressed = True
             dir = 1
         Else
@@ -136,8 +136,8 @@ Public Class cls_controls
         End If
     End Sub
 
-    Private Sub Right(ByVal down As Boolean)
-        If down = True Then
+    Private Sub Right(ByVal ispressed As Boolean)
+        If ispressed = True Then
             rightpressed = True
             dir = 2
         Else
@@ -145,16 +145,16 @@ Public Class cls_controls
         End If
     End Sub
 
-    Private Sub Enter(ByVal down As Boolean)
-        If down = True Then
+    Private Sub Enter(ByVal ispressed As Boolean)
+        If ispressed = True Then
             enterpressed = True
         Else
             enterpressed = False
         End If
     End Sub
 
-    Private Sub Escape(ByVal down As Boolean)
-        If down = True Then
+    Private Sub Escape(ByVal ispressed As Boolean)
+        If ispressed = True Then
             escapepressed = True
             ' Escape closes the main form as soon as it is pressed.
             frm_main.Close()
