@@ -45,8 +45,7 @@ Public Class cls_IO
                     ' A [Tile] block holds the tile file name, then its X and Y tile coordinates.
                     Dim mytile As String = myreader.ReadLine()
                     Dim mytilepos As New Point(myreader.ReadLine(), myreader.ReadLine())
-                    Dim loadedtile As cls_tile = LoadTile(inpath & "/tiles/" & mytile, mytilepos, curlayer, inpath)
-                    returntiles.Add(loadedtile)
+                    returntiles.Add(LoadTile(inpath & "/tiles/" & mytile, mytilepos, curlayer, inpath))
                 Case "[Layer]"
                     line = ""
                     curlayer = myreader.ReadLine()
@@ -161,7 +160,6 @@ Public Class cls_IO
                     myreader.Close()
             End Select
         Loop Until line = "[End]"
-        Dim mymapinfo As New cls_mapinfo(infoimg, infoname, infodesc, infostartlevel)
-        Return mymapinfo
+        Return New cls_mapinfo(infoimg, infoname, infodesc, infostartlevel)
     End Function
 End Class

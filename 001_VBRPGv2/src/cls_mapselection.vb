@@ -18,11 +18,8 @@ Public Class cls_mapselection
         Dim paths() As String
         paths = System.IO.Directory.GetDirectories(Application.StartupPath & "/maps/")
 
-        Dim mapinfotoadd As cls_mapinfo
-
         For Each Thispath As String In paths
-            mapinfotoadd = inputoutput.GetMapinfo(Thispath)
-            list_mapinfos.Add(mapinfotoadd)
+            list_mapinfos.Add(inputoutput.GetMapinfo(Thispath))
         Next
 
 
@@ -99,9 +96,7 @@ Public Class cls_mapselection
         Return list_mapinfos(selected).Image
     End Function
     Private Function PreviewImagePos() As Point
-        Dim ImageHeight As Integer = PreviewImage.Height
-
-        Return New Point(8, (240 - ImageHeight) / 2)
+        Return New Point(8, (240 - PreviewImage.Height) / 2)
     End Function
     Private Function Description() As String
 
