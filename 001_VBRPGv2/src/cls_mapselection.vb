@@ -28,7 +28,7 @@ Public Class cls_mapselection
     Function Render() As Bitmap
         Dim TempMap As New Bitmap(336, 240)
         Dim g As Graphics = Graphics.FromImage(TempMap)
-        g.Clear(Color.Black)
+        g.Clear(backcolor)
         Using background As New Bitmap(Application.StartupPath & "/img/BG_Charselection.bmp")
             g.DrawImageUnscaled(background, New Point(0, 0))
         End Using
