@@ -3,7 +3,7 @@ Imports System.Drawing
 Public Class cls_tile
 
     Private pos As Point
-    Private texture As New Bitmap(16, 16)
+    Private texture As Bitmap
     Private layer As Integer
     Private col As Boolean
 
