@@ -57,16 +57,11 @@ Public Class cls_tile
         Dim file As New StreamWriter(inname)
         file.AutoFlush = True
 
-        Dim transparencycolor_r, transparencycolor_g, transparencycolor_b As Integer
-        transparencycolor_r = transparency.R
-        transparencycolor_g = transparency.G
-        transparencycolor_b = transparency.B
-
         ' Section order and one value per line form the file format.
         file.WriteLine("[Transparency]")
-        file.WriteLine(transparencycolor_r)
-        file.WriteLine(transparencycolor_g)
-        file.WriteLine(transparencycolor_b)
+        file.WriteLine(transparency.R)
+        file.WriteLine(transparency.G)
+        file.WriteLine(transparency.B)
         file.WriteLine()
         file.WriteLine("[Tileset]")
         ' Only the file name is written, and the folder is dropped.
